@@ -90,9 +90,8 @@ Public Class Theme
 	End Sub
 
 	''' <summary>
-	''' Builds the rounded outline one row at a time. The form passed in only supplies the width
-	''' and height; the region is set on this control's own window. It also starts the hover
-	''' timer.
+	''' Builds the rounded outline one row at a time from the width and height of the form passed
+	''' in, and sets it on that form's window. It also starts the hover timer.
 	''' </summary>
 	Public Sub SethWndRgn(ByRef hWnd As Form) '設定
 		Dim hWndW, hWndH As Integer
@@ -181,7 +180,7 @@ Public Class Theme
 		hRgn = CreateRectRgn(11, hWndH - 1, hWndW - 4, hWndH)
 		CombineRgn(hMyRgn, hMyRgn, hRgn, 2)
 		DeleteObject(hRgn)
-		SetWindowRgn(Me.Handle.ToInt32, hMyRgn, True)
+		SetWindowRgn(hWnd.Handle.ToInt32, hMyRgn, True)
 		TimerTheme.Enabled = True
 		DeleteObject(hMyRgn)
 	End Sub
@@ -228,7 +227,7 @@ Public Class Theme
 		PictureBox0.Image = PictureBox42.Image
 	End Sub
 
-	Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+	Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
 		If m_MaxButton Then
 			TimerTheme.Enabled = False
 			PictureBox1.Image = PictureBox52.Image
