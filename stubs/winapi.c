@@ -195,14 +195,26 @@ static Display *display(void)
 	return dpy;
 }
 
-/* Shapes the window and the frame window of the same size that Mono puts around it. */
+/* Asks for a repaint of the window and everything in it (Expose events). */
+static void redraw_all(Display *dpy, Window w)
+{
+	Window root, parent, *children = NULL;
+	unsigned int i, n = 0;
+	XClearArea(dpy, w, 0, 0, 0, 0, True);
+	if (XQueryTree(dpy, w, &root, &parent, &children, &n))
+		for (i = 0; i < n; i++) redraw_all(dpy, children[i]);
+	if (children) XFree(children);
+}
+
+/* Shapes the frame window that Mono puts around the window the handle names, and that window
+ * at its place in the frame: the region is relative to the whole window, as on Windows. */
 int SetWindowRgn(int hwnd, int handle, int redraw)
 {
 	Display *dpy = display();
 	RectList *r = region(handle);
 	XRectangle *rects;
-	Window w = (Window)(unsigned int)hwnd, root, parent, *children;
-	unsigned int width, height, pw, ph, border, depth, nchildren;
+	Window w = (Window)(unsigned int)hwnd, root, parent, *children = NULL;
+	unsigned int width, height, border, depth, nchildren;
 	int i, n = 0, x, y;
 	if (!dpy || !r) return 0;
 	rects = malloc(r->count * sizeof(XRectangle));
@@ -214,14 +226,15 @@ int SetWindowRgn(int hwnd, int handle, int redraw)
 		rects[n].height = r->rects[i][3] - r->rects[i][1];
 		n++;
 	}
-	XShapeCombineRectangles(dpy, w, ShapeBounding, 0, 0, rects, n, ShapeSet, Unsorted);
-	XGetGeometry(dpy, w, &root, &x, &y, &width, &height, &border, &depth);
-	if (XQueryTree(dpy, w, &root, &parent, &children, &nchildren)) {
-		if (children) XFree(children);
-		XGetGeometry(dpy, parent, &root, &x, &y, &pw, &ph, &border, &depth);
-		if (parent != root && pw == width && ph == height)
-			XShapeCombineRectangles(dpy, parent, ShapeBounding, 0, 0, rects, n, ShapeSet, Unsorted);
+	if (!XQueryTree(dpy, w, &root, &parent, &children, &nchildren)) parent = root;
+	if (children) XFree(children);
+	x = y = 0;
+	if (parent != root) {
+		XGetGeometry(dpy, w, &root, &x, &y, &width, &height, &border, &depth);
+		XShapeCombineRectangles(dpy, parent, ShapeBounding, 0, 0, rects, n, ShapeSet, Unsorted);
 	}
+	XShapeCombineRectangles(dpy, w, ShapeBounding, -x, -y, rects, n, ShapeSet, Unsorted);
+	if (redraw) redraw_all(dpy, parent != root ? parent : w);
 	XFlush(dpy);
 	free(rects);
 	return 1;
