@@ -92,11 +92,12 @@ static void ini_find(const char *text, const char *section, const char *key, Ini
 int GetPrivateProfileStringA(const char *section, const char *key, const char *def,
 	char *buffer, int size, const char *file)
 {
-	char *text = ini_load(file);
+	char *text;
 	const char *value = def ? def : "";
 	long n = (long)strlen(value);
 	IniFind f;
-	if (size <= 0) { free(text); return 0; }
+	if (size <= 0) return 0;
+	text = ini_load(file);
 	if (text) {
 		ini_find(text, section, key, &f);
 		if (f.line >= 0) { value = text + f.value; n = f.value_end - f.value; }

@@ -55,10 +55,10 @@ Public Class ThemeTests
         theme.SethWndRgn(form)
         Dim count, ordering As Integer
         Dim rects As IntPtr = XShapeGetRectangles(Display, form.Handle, 0, count, ordering)
-        Dim first() As Short = {Runtime.InteropServices.Marshal.ReadInt16(rects, 0), Runtime.InteropServices.Marshal.ReadInt16(rects, 2), Runtime.InteropServices.Marshal.ReadInt16(rects, 4), Runtime.InteropServices.Marshal.ReadInt16(rects, 6)}
-        Dim last() As Short = {Runtime.InteropServices.Marshal.ReadInt16(rects, count * 8 - 8), Runtime.InteropServices.Marshal.ReadInt16(rects, count * 8 - 6), Runtime.InteropServices.Marshal.ReadInt16(rects, count * 8 - 4), Runtime.InteropServices.Marshal.ReadInt16(rects, count * 8 - 2)}
-        Assert.Equal(New Short() {288, 0, 71, 1}, first)
-        Assert.Equal(New Short() {11, 235, 349, 1}, last)
+        ' Each XRectangle is x, y, width, height: four 16-bit fields.
+        Dim rectangle = Function(index As Integer) Enumerable.Range(0, 4).Select(Function(field) Runtime.InteropServices.Marshal.ReadInt16(rects, index * 8 + field * 2)).ToArray()
+        Assert.Equal(New Short() {288, 0, 71, 1}, rectangle(0))
+        Assert.Equal(New Short() {11, 235, 349, 1}, rectangle(count - 1))
         Assert.True(theme.TimerTheme.Enabled)
     End Sub
 
