@@ -180,9 +180,9 @@ Public Class Theme
 		hRgn = CreateRectRgn(11, hWndH - 1, hWndW - 4, hWndH)
 		CombineRgn(hMyRgn, hMyRgn, hRgn, 2)
 		DeleteObject(hRgn)
-		SetWindowRgn(hWnd.Handle.ToInt32, hMyRgn, True)
+		' Once set, the region belongs to the window; only a region that was not set is deleted.
+		If SetWindowRgn(hWnd.Handle.ToInt32, hMyRgn, True) = 0 Then DeleteObject(hMyRgn)
 		TimerTheme.Enabled = True
-		DeleteObject(hMyRgn)
 	End Sub
 
 	Public Property MaxButton() As Boolean
@@ -247,18 +247,17 @@ Public Class Theme
 	End Sub
 
 	Private Sub PictureBox0_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox0.MouseUp
-		' Enabling the timer and then calling Timeout leaves it stopped after any button is
-		' released.
-		TimerTheme.Enabled = True
+		' Every release starts the hover timer again, which the press stopped.
 		Timeout()
+		TimerTheme.Enabled = True
 		' The control must sit on a form, or FindForm returns Nothing and this line throws.
 		Me.FindForm.Close()
 	End Sub
 
 	Private Sub PictureBox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
 		If m_MaxButton Then
-			TimerTheme.Enabled = True
 			Timeout()
+			TimerTheme.Enabled = True
 			Dim thisfrm As Form = Me.FindForm
 			' Bounds are saved only on the first maximize, so a second click cannot overwrite
 			' them with the full-screen size.
@@ -280,8 +279,8 @@ Public Class Theme
 
 
 	Private Sub PictureBox2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox2.MouseUp
-		TimerTheme.Enabled = True
 		Timeout()
+		TimerTheme.Enabled = True
 		Dim thisfrm As Form = Me.FindForm
 		' Restores only after a maximize. Otherwise the saved fields still hold zeros.
 		If SetMaxRes Then
@@ -296,8 +295,8 @@ Public Class Theme
 
 	Private Sub PictureBox3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox3.MouseUp
 		If m_MinButton Then
-			TimerTheme.Enabled = True
 			Timeout()
+			TimerTheme.Enabled = True
 			Me.FindForm.WindowState = FormWindowState.Minimized
 		End If
 	End Sub

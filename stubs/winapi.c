@@ -208,7 +208,8 @@ static void redraw_all(Display *dpy, Window w)
 }
 
 /* Shapes the frame window that Mono puts around the window the handle names, and that window
- * at its place in the frame: the region is relative to the whole window, as on Windows. */
+ * at its place in the frame: the region is relative to the whole window, as on Windows. On
+ * success the region is the system's, as on Windows: X keeps the shape, so it is freed here. */
 int SetWindowRgn(int hwnd, int handle, int redraw)
 {
 	Display *dpy = display();
@@ -238,6 +239,7 @@ int SetWindowRgn(int hwnd, int handle, int redraw)
 	if (redraw) redraw_all(dpy, parent != root ? parent : w);
 	XFlush(dpy);
 	free(rects);
+	DeleteObject(handle);
 	return 1;
 }
 

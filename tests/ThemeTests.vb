@@ -135,6 +135,15 @@ Public Class ThemeTests
         Pump(400)
         Assert.Same(theme.PictureBox41.Image, theme.PictureBox0.Image)
         Assert.Same(theme.PictureBox74.Image, theme.PictureBox3.Image)
+
+        ' A released button hands the pictures back to the timer.
+        theme.MinButton = True
+        Raise(theme.PictureBox3, "OnMouseDown")
+        Raise(theme.PictureBox3, "OnMouseUp")
+        Cursor.Position = theme.PictureBox0.PointToScreen(New Point(5, 5))
+        Pump(400)
+        Assert.Same(theme.PictureBox43.Image, theme.PictureBox0.Image)
+        Assert.Same(theme.PictureBox71.Image, theme.PictureBox3.Image)
     End Sub
 
     <Fact>
