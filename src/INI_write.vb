@@ -23,22 +23,19 @@ Module INI_write
 
     Public Function ReadINI(ByRef section As String, ByRef key As String, ByRef fileNAME As String) As String
         Dim buff As String
-        Dim result As Integer
         buff = ""
         ' GetPrivateProfileString writes into this buffer, so it must hold the 1024 characters
         ' passed as nSize.
         buff = buff.PadLeft(1024, Chr(0))
 
-        result = GetPrivateProfileString(section, key, "", buff, 1024, fileNAME)
+        GetPrivateProfileString(section, key, "", buff, 1024, fileNAME)
         ' Keeps only the text before the first Chr(0); a missing key gives the empty default.
         ReadINI = Left(buff, InStr(buff, Chr(0)) - 1)
     End Function
 
     Public Sub WriteIni(ByRef section As String, ByRef key As String, ByRef strng As String, ByRef fileNAME As String)
 
-        Dim xxx As Integer
-
-        xxx = WritePrivateProfileString(section, key, strng, fileNAME)
+        WritePrivateProfileString(section, key, strng, fileNAME)
     End Sub
     Public Sub Main()
         ' PwdKey
